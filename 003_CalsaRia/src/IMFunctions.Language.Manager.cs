@@ -173,6 +173,10 @@ namespace CalsaRia
             dtbl.Rows.Add(98, "Keuze van taal werd opgeslagen.\nU dient het programma te herstarten om de taal te activeren.", "lic_change_taal_saved");
 
             dtbl.Rows.Add(99, "Fout bij het toekennen van de taal.", "lbl_error_taal");
+            // Captions FrmLicense reads beyond the IDs above.
+            dtbl.Rows.Add(100, "Vergrendel chatten op www.facebook.com webpagina. (Via Mivinix SE FB Chat Disabler)", "lbl_check_webchat_disable");
+            dtbl.Rows.Add(107, "&Verwijder wachtwoord", "cmd_remove_pw");
+            dtbl.Rows.Add(121, "Licentie kopen", "cmd_buy_lic");
 
             // The file name has no directory of its own; "dutch" gives "dutch.xml" in the startup
             // folder, which is the name the constructor builds for IM_Languages.Dutch.
