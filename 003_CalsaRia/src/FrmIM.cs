@@ -18,6 +18,8 @@ namespace CalsaRia
         private Label lbl_title;
         private Button btn_license;
         private IMLanguages MyObjectTEXT = null;
+        private FrmLicense mLicenseForm = null;
+        private bool mCloseProgram = false;
 
         public FrmIM()
         {
@@ -126,7 +128,14 @@ namespace CalsaRia
             using (FrmLicense license = new FrmLicense(true, false, false, false, ReadSetting("StartupLicense", 1), this, password,
                 ReadSetting("AutoNotification", 0) == 1, ReadSetting("ErrorLog", 0) == 1, MyObjectTEXT))
             {
+                mLicenseForm = license;
                 license.ShowDialog(this);
+                mLicenseForm = null;
+            }
+            // Closed once the dialog is, so Application.Run ends on every platform.
+            if (mCloseProgram)
+            {
+                Close();
             }
         }
 
@@ -167,7 +176,11 @@ namespace CalsaRia
             Inform(51);
             if (bCloseProgram)
             {
-                Application.Exit();
+                mCloseProgram = true;
+                if (mLicenseForm != null)
+                {
+                    mLicenseForm.Close();
+                }
             }
         }
 

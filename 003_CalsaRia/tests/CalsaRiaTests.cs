@@ -74,6 +74,7 @@ public class CalsaRiaTests : IDisposable
 		using (new Dialogs(f => { ComboBox combo = ((FrmTaal)f).combotaal; names = combo.Items.Cast<object>().ToArray(); combo.SelectedIndex = 2; Click(f, "cmd_set_language"); }))
 			window = new FrmIM();
 		Assert.Equal(new object[] { "Nederlands", "English", "Français", "Deutsch" }, names);
+		CalsaRia.Properties.Settings.Default.Reload();
 		Assert.Equal("3", CalsaRia.Properties.Settings.Default.Language);
 		Assert.True(File.Exists(Path.Combine(Application.StartupPath, "french.xml")));
 		Assert.Equal(T(1), window.Text);
@@ -111,7 +112,7 @@ public class CalsaRiaTests : IDisposable
 		}, Reply(DialogResult.Yes), Reply(DialogResult.OK), Reply(DialogResult.Yes), Reply(DialogResult.OK));
 		Assert.Equal(new[] { "'' " + T(77), T(52), "'TYPE 1 : Free License - No Encryption protection' " + T(77), T(51) }, d.Messages);
 		Assert.Equal(1, Registry.CurrentUser.OpenSubKey(Key).GetValue("StartupLicense"));
-		Assert.False(window.Visible);
+		Assert.True(window.IsDisposed);
 	}
 
 	[Fact]
@@ -170,7 +171,7 @@ public class CalsaRiaTests : IDisposable
 		string prefix = "http://127.0.0.1:" + ((IPEndPoint)free.LocalEndpoint).Port + "/license/";
 		free.Stop();
 		HttpListener server = LicenseServer.Program.Start(prefix);
-		CalsaRia.Properties.Settings.Default.LicenseServer = prefix;
+		CalsaRia.Properties.Settings.Default["LicenseServer"] = prefix;
 		Action<Form> enter(string code) => f => { Find<TextBox>(f, "txt_code").Text = code; f.DialogResult = DialogResult.OK; };
 		Dialogs d = OpenLicense(StartWindow(), f => {
 			Click(f, "CmdAddLicense");

@@ -23,12 +23,11 @@ namespace CalsaRia.Properties
         /// <summary>
         /// Address the licence codes are sent to.
         /// </summary>
-        [global::System.Configuration.UserScopedSettingAttribute()]
+        [global::System.Configuration.ApplicationScopedSettingAttribute()]
         [global::System.Configuration.DefaultSettingValueAttribute("http://127.0.0.1:8765/license/")]
         public string LicenseServer
         {
             get { return ((string)(this["LicenseServer"])); }
-            set { this["LicenseServer"] = value; }
         }
     }
 }
