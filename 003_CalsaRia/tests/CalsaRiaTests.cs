@@ -14,7 +14,6 @@ using static Dialogs;
 public class CalsaRiaTests : IDisposable
 {
 	const string Key = "Software\\CalsaRia";
-	static readonly string[] LanguageFiles = { "dutch", "english", "french", "german" };
 	readonly IMLanguages table = new IMLanguages(IM_Languages.German);
 
 	public CalsaRiaTests()
@@ -34,7 +33,8 @@ public class CalsaRiaTests : IDisposable
 
 	static void DeleteLanguageFiles()
 	{
-		foreach (string name in LanguageFiles)
+		// FrmIM names each language's table after its IM_Languages name.
+		foreach (string name in Enum.GetNames(typeof(IM_Languages)).Select(n => n.ToLowerInvariant()))
 		{
 			File.Delete(Path.Combine(Application.StartupPath, name + ".xml"));
 			File.Delete(Path.Combine(Application.StartupPath, name + ".xsd"));
