@@ -169,9 +169,30 @@ public class EIDCardTests : IDisposable
 		card.CardInserted += (s, e) => events.Add("inserted");
 		card.CardActivated += (s, e) => events.Add("activated");
 		card.CardError += (s, e) => events.Add("error " + EIDCard.GetErrorStr(e.Error));
+		card.CardRemoved += (s, e) => events.Add("removed");
+		card.CardWaiting += (s, e) => events.Add("waiting");
+		card.CardInvalid += (s, e) => events.Add("invalid");
 		card.InitReader();
 		Assert.False(card.ReadSisId());
 		Assert.Equal(new[] { "inserted", "activated", "error The requested file is not on the card" }, events);
+
+		events.Clear();
+		Directory.Delete(dir, true);
+		Assert.False(card.ReadId());
+		Assert.False(card.IsEIDCard());
+		Assert.Equal(new[] { "removed", "error No card is in the reader" }, events);
+
+		events.Clear();
+		card.DoneReader();
+		card.InitReader(false);
+		Assert.Equal(new[] { "waiting" }, events);
+
+		events.Clear();
+		Directory.CreateDirectory(dir);
+		Write("address.txt", "street=Kerkstraat 1\n");
+		card.DoneReader();
+		card.InitReader(0);
+		Assert.Equal(new[] { "inserted", "invalid" }, events);
 	}
 
 	[Fact]

@@ -9,6 +9,11 @@
  *   pin.txt                              the card's PIN
  *
  * EID_READERS lists the reader names, separated by ';' (one reader when unset).
+ *
+ * InitReader with a reader selected reports: no card folder, the reader waits (card_waiting); a card
+ * folder, the card inserted (card_inserted), then active (card_active) when it holds identity.txt or
+ * sis.txt, else invalid (card_invalid). A later card call that finds the folder InitReader saw gone
+ * reports the card removed (card_removed), once, then the no-card error.
  */
 #include <stddef.h>
 #include <stdio.h>
@@ -68,6 +73,7 @@ static const field sis_fields[] = {
 static manager_data callbacks;
 static int initialised;
 static int selected = -1;
+static char seen_dir[4096];
 
 static const char *reader_names(void)
 {
@@ -120,13 +126,31 @@ int GetSelectedReaderIndex(void)
 	return selected;
 }
 
+static void call(manager_proc proc)
+{
+	if (proc)
+		proc();
+}
+
 static const char *card_dir(void)
 {
 	struct stat st;
 	const char *dir = getenv("EID_CARD_DIR");
+	if (seen_dir[0] && (stat(seen_dir, &st) != 0 || !S_ISDIR(st.st_mode))) {
+		seen_dir[0] = '\0';
+		call(callbacks.card_removed);
+	}
 	if (!initialised || selected < 0 || !dir || stat(dir, &st) != 0 || !S_ISDIR(st.st_mode))
 		return NULL;
 	return dir;
+}
+
+static int card_has(const char *dir, const char *name)
+{
+	char path[4096];
+	struct stat st;
+	snprintf(path, sizeof path, "%s/%s", dir, name);
+	return stat(path, &st) == 0;
 }
 
 static void report(int error)
@@ -154,15 +178,20 @@ static FILE *open_card_file(const char *name)
 
 int InitSelectedReader(const manager_data *md, int number)
 {
+	const char *dir;
 	callbacks = *md;
 	initialised = 1;
-	SelectReader(number);
-	if (card_dir()) {
-		if (callbacks.card_inserted)
-			callbacks.card_inserted();
-		if (callbacks.card_active)
-			callbacks.card_active();
+	seen_dir[0] = '\0';
+	if (!SelectReader(number))
+		return 1;
+	dir = card_dir();
+	if (!dir) {
+		call(callbacks.card_waiting);
+		return 1;
 	}
+	snprintf(seen_dir, sizeof seen_dir, "%s", dir);
+	call(callbacks.card_inserted);
+	call(card_has(dir, "identity.txt") || card_has(dir, "sis.txt") ? callbacks.card_active : callbacks.card_invalid);
 	return 1;
 }
 
@@ -181,6 +210,7 @@ void DoneReader(void)
 	memset(&callbacks, 0, sizeof callbacks);
 	initialised = 0;
 	selected = -1;
+	seen_dir[0] = '\0';
 }
 
 static int read_record(const char *name, const field *fields, void *record, size_t size)
@@ -263,13 +293,8 @@ int SaveRrnCertificate(const char *f) { return save_data("rrn.crt", f); }
 /* An EID card is one that holds identity data; a SIS card holds only sis.txt. */
 int IsEIDCard(void)
 {
-	char path[4096];
-	struct stat st;
 	const char *dir = card_dir();
-	if (!dir)
-		return 0;
-	snprintf(path, sizeof path, "%s/identity.txt", dir);
-	return stat(path, &st) == 0;
+	return dir && card_has(dir, "identity.txt");
 }
 
 int VerifyPin(const char *pin)
