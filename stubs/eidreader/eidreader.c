@@ -132,15 +132,20 @@ static void call(manager_proc proc)
 		proc();
 }
 
-static const char *card_dir(void)
+static int is_dir(const char *path)
 {
 	struct stat st;
+	return stat(path, &st) == 0 && S_ISDIR(st.st_mode);
+}
+
+static const char *card_dir(void)
+{
 	const char *dir = getenv("EID_CARD_DIR");
-	if (seen_dir[0] && (stat(seen_dir, &st) != 0 || !S_ISDIR(st.st_mode))) {
+	if (seen_dir[0] && !is_dir(seen_dir)) {
 		seen_dir[0] = '\0';
 		call(callbacks.card_removed);
 	}
-	if (!initialised || selected < 0 || !dir || stat(dir, &st) != 0 || !S_ISDIR(st.st_mode))
+	if (!initialised || selected < 0 || !dir || !is_dir(dir))
 		return NULL;
 	return dir;
 }
