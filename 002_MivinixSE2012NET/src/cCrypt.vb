@@ -107,8 +107,8 @@ Public Class cCrypt
             DecryptedString_ = Encoding.UTF8.GetString(MS.ToArray)
             MS.Close()
             RijndaelManaged.Clear()
-        Catch
-            DecryptedString_ = "Error in keypair using Mivinix SE Protocol, remote protocol is not correct!"
+        Catch ex As Exception
+            Throw New CryptographicException("Error in keypair using Mivinix SE Protocol, remote protocol is not correct!", ex)
         End Try
     End Sub
 #End Region
@@ -131,8 +131,8 @@ Public Class cCrypt
                                     ByVal AESKeySize As Integer, ByVal Password As String, ByVal Direction As CryptoAction)
         Dim RijndaelManaged As AesManaged
         Dim CryptoTransform As CryptoStream = Nothing
-        Dim FSInput As FileStream
-        Dim FSOutput As FileStream
+        Dim FSInput As FileStream = Nothing
+        Dim FSOutput As FileStream = Nothing
         Dim DeriveBytes As Rfc2898DeriveBytes
         Dim SaltBytes() As Byte
         Dim Data() As Byte
@@ -192,14 +192,19 @@ Public Class cCrypt
             End While
             ' closes and flushes the crypto stream buffers
             CryptoTransform.Close()
-
-            ' closes the input and output buffer streams
-            FSInput.Close()
-            FSOutput.Close()
             RijndaelManaged.Clear()
 
         Catch ex As Exception
-            MsgBox(ex.Message.ToString, MsgBoxStyle.Critical, Application.ProductName)
+            ' a failed run leaves no partial output file behind, and the caller is told
+            If FSOutput IsNot Nothing Then
+                FSOutput.Close()
+                File.Delete(strOutputFile)
+            End If
+            Throw
+        Finally
+            ' closes the input and output buffer streams, also when the run fails
+            If FSInput IsNot Nothing Then FSInput.Close()
+            If FSOutput IsNot Nothing Then FSOutput.Close()
         End Try
     End Sub
 #End Region

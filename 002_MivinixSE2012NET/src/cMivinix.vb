@@ -360,6 +360,8 @@ Public Class cMivinix
             Me.TextToEncrypt = EncryptionEngine.DecryptedString
             StatusCrypt = ""
         Catch ex As Exception
+            ' an empty text tells the caller that the package was not decrypted
+            Me.TextToEncrypt = ""
             MsgBox(ex.Message.ToString, MsgBoxStyle.Critical, Application.ProductName)
             Exit Sub
         End Try

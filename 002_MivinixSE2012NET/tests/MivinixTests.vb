@@ -1,5 +1,9 @@
 Imports System
+Imports System.Collections.Generic
 Imports System.IO
+Imports System.Linq
+Imports System.Reflection
+Imports System.Windows.Forms
 Imports Mivinix_SE_2012_NET
 Imports Xunit
 
@@ -34,12 +38,42 @@ Public Class MivinixTests
         Assert.EndsWith("<!END!>", m.TextToDecrypt)
     End Sub
 
+    ' Answers each message box that opens while it lives, and keeps its text.
+    Private NotInheritable Class MessageBoxes
+        Implements IDisposable
+        Private Shared ReadOnly BoxType As Type = GetType(Form).Assembly.GetType("System.Windows.Forms.MessageBox+MessageBoxForm")
+        Private ReadOnly Ticker As New Timer With {.Interval = 50}
+        Private ReadOnly Seen As New HashSet(Of Form)
+        Public ReadOnly Texts As New List(Of String)
+
+        Public Sub New()
+            AddHandler Ticker.Tick, AddressOf Tick
+            Ticker.Start()
+        End Sub
+
+        Private Sub Tick(ByVal sender As Object, ByVal e As EventArgs)
+            For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                If f.GetType() Is BoxType AndAlso f.Visible AndAlso Seen.Add(f) Then
+                    Texts.Add(CStr(BoxType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+                    f.DialogResult = DialogResult.OK
+                End If
+            Next
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Ticker.Dispose()
+        End Sub
+    End Class
+
     <Fact>
-    Public Sub WrongPasswordGivesKeypairError()
+    Public Sub WrongPasswordShowsKeypairErrorAndClearsText()
         Dim m As cMivinix = Encrypted("Hallo", "secret")
         m.EncryptionPassword = "other"
-        m.DecryptionStart()
-        Assert.StartsWith("Error in keypair", m.TextToEncrypt)
+        Using boxes As New MessageBoxes
+            m.DecryptionStart()
+            Assert.StartsWith("Error in keypair", Assert.Single(boxes.Texts))
+        End Using
+        Assert.Equal("", m.TextToEncrypt)
     End Sub
 
     <Theory>
@@ -71,6 +105,15 @@ Public Class MivinixTests
         m.FileToEncrypt = original & ".out"
         m.StartFileDecryption()
         Assert.Equal(data, File.ReadAllBytes(m.FileToEncrypt))
+
+        ' a wrong password shows the error, leaves no output and releases both files
+        m.EncryptionPassword = "other"
+        Using boxes As New MessageBoxes
+            m.StartFileDecryption()
+            Assert.Single(boxes.Texts)
+        End Using
+        Assert.False(File.Exists(m.FileToEncrypt))
+        File.Open(m.FileToDecrypt, FileMode.Open, FileAccess.ReadWrite, FileShare.None).Close()
     End Sub
 
     <Theory>
