@@ -37,15 +37,18 @@ namespace SyneFen
 		public static Configuration Deserialize(string file)
 		{
 			XmlSerializer serializer = new XmlSerializer(typeof(Configuration));
-			StreamReader reader = File.OpenText(file);
-			XmlReaderSettings settings = new XmlReaderSettings();
-			// Ignoring the DTD and clearing the resolver keep loading from fetching external
-			// entities or schemas.
-			settings.DtdProcessing = DtdProcessing.Ignore;
-			settings.XmlResolver = null;
-			Configuration c = (Configuration)serializer.Deserialize(XmlReader.Create(reader, settings));
-			reader.Close();
-			return c;
+			// The file is closed also when a malformed file makes Deserialize throw.
+			using (StreamReader reader = File.OpenText(file))
+			{
+				XmlReaderSettings settings = new XmlReaderSettings();
+				// Ignoring the DTD and clearing the resolver keep loading from fetching external
+				// entities or schemas.
+				settings.DtdProcessing = DtdProcessing.Ignore;
+				settings.XmlResolver = null;
+				Configuration c = (Configuration)serializer.Deserialize(XmlReader.Create(reader, settings));
+				reader.Close();
+				return c;
+			}
 
 		}
 
