@@ -267,9 +267,8 @@ namespace EIDNative
 			if (picbuf != null) {
 				MemoryStream ms = new MemoryStream(picbuf);
 				// Writes the field directly. On a failed read the previous photo is kept, not
-				// cleared.
+				// cleared. The stream stays open for the life of the image, as GDI+ needs.
 				picture = Image.FromStream(ms);
-                ms.Dispose();
 			}
 			else { 
                 return false;
@@ -350,10 +349,13 @@ namespace EIDNative
 		/// <exception cref="EIDMissingException">BeidReader.dll missing</exception>
 		public void InitReader(bool supportMiddleware, int readerNumber) {
 			try {
+				// true uses InitSelectedReader; false uses InitReaderEx, then selects the reader.
 				if (supportMiddleware)
 					NativeMethods.InitSelectedReader(md, readerNumber);
-				else
-					NativeMethods.InitSelectedReader(md, readerNumber);
+				else {
+					NativeMethods.InitReaderEx(md);
+					NativeMethods.SelectReader(readerNumber);
+				}
 				readerInit = true;
 			} catch(System.DllNotFoundException) {
 				readerInit = false;
