@@ -46,7 +46,6 @@ namespace SyneFen
 				settings.DtdProcessing = DtdProcessing.Ignore;
 				settings.XmlResolver = null;
 				Configuration c = (Configuration)serializer.Deserialize(XmlReader.Create(reader, settings));
-				reader.Close();
 				return c;
 			}
 
