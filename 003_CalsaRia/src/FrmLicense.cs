@@ -529,7 +529,7 @@ namespace CalsaRia
                 comboBox1.Items.Add("TYPE 1 : Free License - No Encryption protection");
                 if (DefaultLic == 1)
                 {
-                    comboBox1.Text = comboBox1.Items[comboBox1.Items.Count - 1].ToString(); ;
+                    comboBox1.Text = comboBox1.Items[comboBox1.Items.Count - 1].ToString();
                 }
 
             }
@@ -539,7 +539,7 @@ namespace CalsaRia
                 comboBox1.Items.Add("TYPE 2 : Personal Encryption License");
                 if (DefaultLic == 2)
                 {
-                    comboBox1.Text = comboBox1.Items[comboBox1.Items.Count - 1].ToString(); ;
+                    comboBox1.Text = comboBox1.Items[comboBox1.Items.Count - 1].ToString();
                 }
             }
 
@@ -548,7 +548,7 @@ namespace CalsaRia
                 comboBox1.Items.Add("TYPE 3 : Personal Encryption eID -17 / KidsID - License");
                 if (DefaultLic == 3)
                 {
-                    comboBox1.Text = comboBox1.Items[comboBox1.Items.Count - 1].ToString(); ;
+                    comboBox1.Text = comboBox1.Items[comboBox1.Items.Count - 1].ToString();
                 }
             }
 
@@ -557,7 +557,7 @@ namespace CalsaRia
                 comboBox1.Items.Add("TYPE 4 : City Encryption eID -17 / KidsID - License");
                 if (DefaultLic == 4)
                 {
-                    comboBox1.Text = comboBox1.Items[comboBox1.Items.Count - 1].ToString(); ;
+                    comboBox1.Text = comboBox1.Items[comboBox1.Items.Count - 1].ToString();
                 }
             }
 
