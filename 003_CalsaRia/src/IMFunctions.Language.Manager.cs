@@ -180,9 +180,9 @@ namespace CalsaRia
 
             // The file name has no directory of its own; "dutch" gives "dutch.xml" in the startup
             // folder, which is the name the constructor builds for IM_Languages.Dutch.
-            dtbl.WriteXml(Application.StartupPath.ToString() + "\\" + NewLanguage + ".xml");
+            dtbl.WriteXml(Application.StartupPath + "\\" + NewLanguage + ".xml");
             // The schema goes to a separate file, which GetID reads before the data.
-            dtbl.WriteXmlSchema(Application.StartupPath.ToString() + "\\" + NewLanguage + ".xsd");
+            dtbl.WriteXmlSchema(Application.StartupPath + "\\" + NewLanguage + ".xsd");
         }
         #region "Traditional Funcs"
         /// <summary>
@@ -237,7 +237,7 @@ namespace CalsaRia
         #region "Select Language"
             // Language files are expected in the application folder, as CreateNewLanguageFile
             // writes them.
-            mLangFile = Application.StartupPath.ToString() + "\\";
+            mLangFile = Application.StartupPath + "\\";
             switch (LanguageToUse)
             {
                 case IM_Languages.Dutch:
