@@ -57,7 +57,7 @@ Public Class cCrypt
             MS.Close()
             Rijndael.Clear()
         Catch ex As Exception
-            MsgBox(ex.Message.ToString, MsgBoxStyle.Critical, Application.ProductName)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Application.ProductName)
         End Try
     End Sub
 #End Region

@@ -189,7 +189,7 @@ Public Class cMivinix
                 SyntaxError = ErrorCodes.NoChars
             End If
         Catch ex As Exception
-            MsgBox(ex.Message.ToString, MsgBoxStyle.Critical, Application.ProductName)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Application.ProductName)
         End Try
         CheckIfIsEncrypted = bIsEncrypted
     End Function
@@ -211,7 +211,7 @@ Public Class cMivinix
             doEncrypt.EncryptOrDecryptFile(Me.FileToDecrypt, Me.FileToEncrypt, 256, Me.EncryptionPassword, cCrypt.CryptoAction.ActionDecrypt)
             t = ""
         Catch ex As Exception
-            MsgBox(ex.Message.ToString, MsgBoxStyle.Critical, Application.ProductName)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Application.ProductName)
         End Try
     End Sub
 
@@ -229,7 +229,7 @@ Public Class cMivinix
                 End If
             End If
         Catch ex As Exception
-            MsgBox(ex.Message.ToString, MsgBoxStyle.Critical, Application.ProductName)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Application.ProductName)
         End Try
         FileCheck = rValue
     End Function
@@ -251,7 +251,7 @@ Public Class cMivinix
             doEncrypt.EncryptOrDecryptFile(Me.FileToEncrypt, Me.FileToDecrypt, 256, Me.EncryptionPassword, cCrypt.CryptoAction.ActionEncrypt)
             t = ""
         Catch ex As Exception
-            MsgBox(ex.Message.ToString, MsgBoxStyle.Critical, Application.ProductName)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Application.ProductName)
         End Try
 
     End Sub
@@ -272,7 +272,7 @@ Public Class cMivinix
             l = e - s
             GText = Mid$(Me.TextToDecrypt, s, l)
         Catch ex As Exception
-            MsgBox(ex.Message.ToString, MsgBoxStyle.Critical, Application.ProductName)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Application.ProductName)
         End Try
         GetPureEncryptedText = GText
     End Function
@@ -283,21 +283,21 @@ Public Class cMivinix
                             "Created by Contoso Labs" & Environment.NewLine & _
                             "Product ID:" & ProductCode, MsgboxHeader, MessageBoxButtons.OK, MessageBoxIcon.Information)
         Catch ex As Exception
-            MsgBox(ex.Message.ToString, MsgBoxStyle.Critical, Application.ProductName)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Application.ProductName)
         End Try
     End Sub
     Public Sub EncryptionStart()
         Try
             EncryptText()
         Catch ex As Exception
-            MsgBox(ex.Message.ToString, MsgBoxStyle.Critical, Application.ProductName)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Application.ProductName)
         End Try
     End Sub
     Public Sub DecryptionStart()
         Try
             DecryptText()
         Catch ex As Exception
-            MsgBox(ex.Message.ToString, MsgBoxStyle.Critical, Application.ProductName)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Application.ProductName)
         End Try
     End Sub
     Private Sub DecryptBericht(ByRef TekstVak As String, ByRef HetBericht As String, ByRef Wachtwoord As String, _
@@ -338,7 +338,7 @@ Public Class cMivinix
             Me.TextToDecrypt = strProtocol(0) & Environment.NewLine & Sign & strProtocol(1) & rdEncryptText & strProtocol(2)
             StatusCrypt = ""
         Catch ex As Exception
-            MsgBox(ex.Message.ToString, MsgBoxStyle.Critical, Application.ProductName)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Application.ProductName)
         End Try
     End Sub
     Private Sub DecryptText()
@@ -362,7 +362,7 @@ Public Class cMivinix
         Catch ex As Exception
             ' an empty text tells the caller that the package was not decrypted
             Me.TextToEncrypt = ""
-            MsgBox(ex.Message.ToString, MsgBoxStyle.Critical, Application.ProductName)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Application.ProductName)
             Exit Sub
         End Try
     End Sub
@@ -379,7 +379,7 @@ Public Class cMivinix
                               Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
         Catch ex As Exception
-            MsgBox(ex.Message.ToString, MsgBoxStyle.Critical, Application.ProductName)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Application.ProductName)
         End Try
     End Sub
     Private Function HexDisplay(ByRef data() As Byte, ByRef n As Integer, ByRef k As Integer) As String
@@ -437,7 +437,7 @@ Public Class cMivinix
                 sreturn = Encoding.Unicode.GetString(Bytes)
             End If
         Catch ex As Exception
-            MsgBox(ex.Message.ToString, MsgBoxStyle.Critical, Application.ProductName)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Application.ProductName)
         End Try
         HexDisplay = sreturn
     End Function
@@ -445,7 +445,7 @@ Public Class cMivinix
         Try
             GetPassword = Encoding.Unicode.GetBytes(Me.EncryptionPassword)
         Catch ex As Exception
-            MsgBox(ex.Message.ToString, MsgBoxStyle.Critical, Application.ProductName)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Application.ProductName)
         End Try
     End Function
   
@@ -507,7 +507,7 @@ Public Class cMivinix
                 ReDim Preserve data(l1 - 1)
             End If
         Catch ex As Exception
-            MsgBox(ex.Message.ToString, MsgBoxStyle.Critical, Application.ProductName)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Application.ProductName)
         End Try
         HexDisplayRev = l1
     End Function
