@@ -195,9 +195,9 @@ Public Class cMivinix
     End Function
 #Region "File En-Decryption"
     Public Sub StartFileDecryption()
-        Dim t As String
+        Dim StatusCrypt As String
         Try
-            t = ""
+            StatusCrypt = ""
             If FileCheck(Me.FileToDecrypt) = 1 Then
                 MessageBox.Show("No files", Application.ProductName)
                 Exit Sub
@@ -206,10 +206,10 @@ Public Class cMivinix
                 MessageBox.Show("No Password", Application.ProductName)
                 Exit Sub
             End If
-            t = "Decrypting filedata"
+            StatusCrypt = "Decrypting filedata"
             Dim doEncrypt As New cCrypt
             doEncrypt.EncryptOrDecryptFile(Me.FileToDecrypt, Me.FileToEncrypt, 256, Me.EncryptionPassword, cCrypt.CryptoAction.ActionDecrypt)
-            t = ""
+            StatusCrypt = ""
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, Application.ProductName)
         End Try
@@ -235,9 +235,9 @@ Public Class cMivinix
     End Function
 
     Public Sub StartFileEncryption()
-        Dim t As String
+        Dim StatusCrypt As String
         Try
-            t = ""
+            StatusCrypt = ""
             If FileCheck(Me.FileToEncrypt) = 1 Then
                 MessageBox.Show("No files", Application.ProductName)
                 Exit Sub
@@ -246,10 +246,10 @@ Public Class cMivinix
                 MessageBox.Show("No Password", Application.ProductName)
                 Exit Sub
             End If
-            t = "Encrypting filedata"
+            StatusCrypt = "Encrypting filedata"
             Dim doEncrypt As New cCrypt
             doEncrypt.EncryptOrDecryptFile(Me.FileToEncrypt, Me.FileToDecrypt, 256, Me.EncryptionPassword, cCrypt.CryptoAction.ActionEncrypt)
-            t = ""
+            StatusCrypt = ""
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, Application.ProductName)
         End Try
